@@ -1,0 +1,32 @@
+Imports System.Net
+Module mdlWeb
+    ''' <summary>
+    ''' Returns the page as text or one of the error codes "-1" to "-4". Proxy = Nothing makes the
+    ''' request connect directly without a proxy.
+    ''' </summary>
+    Public Function GetWebData() As String
+        Dim bytx As Byte()
+        Dim strx As String
+        Try
+            If My.Computer.Network.IsAvailable Then
+                Dim bolx As New WebClient
+                bolx.Proxy = Nothing
+                Try
+                    bytx = bolx.DownloadData("http://www.gametracker.com/server_info/203.0.113.153:27960/")
+                Catch
+                    Return "-1"
+                End Try
+                Try
+                    strx = System.Text.Encoding.UTF8.GetString(bytx)
+                    Return strx
+                Catch
+                    Return "-2"
+                End Try
+            Else
+                Return "-3"
+            End If
+        Catch ex As Exception
+            Return "-4"
+        End Try
+    End Function
+End Module
