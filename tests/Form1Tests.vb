@@ -5,7 +5,40 @@ Imports Xunit
 ' The tests share the registry key, the environment and the working directory.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
+' Runs the stand-in site of stubs/GameTracker on port 8127, with its players.txt in a folder of its own.
+Public Class Site
+    Implements IDisposable
+    Public Const Root As String = "http://127.0.0.1:8127"
+    Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "TalviTo.Tests")
+    Private ReadOnly Server As Process
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        Players("3 12")
+        Server = Process.Start(New ProcessStartInfo("mono", """" + IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GameTracker.exe") + """ 8127") With
+                               {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Folder})
+        Server.StandardOutput.ReadLine()
+    End Sub
+
+    Public Sub Players(ByVal line As String)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "players.txt"), line)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Server.Kill()
+    End Sub
+End Class
+
 Public Class Form1Tests
+    Implements IClassFixture(Of Site)
+    Private ReadOnly Site As Site
+
+    Public Sub New(ByVal site As Site)
+        Me.Site = site
+        site.Players("3 12")
+        Environment.SetEnvironmentVariable("TALVITO_URL", Site.Root)
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+    End Sub
 
     ' Calls one of Form1's own handlers, as its events do.
     Private Shared Sub Run(form As Form1, name As String)
@@ -32,6 +65,30 @@ Public Class Form1Tests
         End Using
         Return shown
     End Function
+
+    Private Shared Function Label1(ByVal form As Form1) As String
+        Return form.Controls("Label1").Text
+    End Function
+
+    <Fact>
+    Public Sub LoadAndUpdateShowThePlayersOnTheSite()
+        Using form As New Form1
+            form.Show()
+            Assert.Matches("^\[\d\d:\d\d:\d\d\] Spieler: 3 von 12$", Label1(form))
+            Site.Players("4 12")
+            Run(form, "LinkLabel1_LinkClicked")
+            Assert.EndsWith("] Spieler: 4 von 12", Label1(form))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASiteThatDoesNotAnswerIsShownAsAnError()
+        Environment.SetEnvironmentVariable("TALVITO_URL", "http://127.0.0.1:1")
+        Using form As New Form1
+            Run(form, "LinkLabel1_LinkClicked")
+            Assert.EndsWith("] ERR: Server antwortet nicht!", Label1(form))
+        End Using
+    End Sub
 
     <Fact>
     Public Sub JoinServerSaysThatGtIsNotRegistered()
