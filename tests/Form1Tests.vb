@@ -91,6 +91,21 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub TheTitleCountsDownAndFetchesAtZero()
+        Using form As New Form1
+            form.TimeToRefresh2 = 3726
+            Run(form, "Timer1_Tick")
+            Assert.Equal("TalviTo (Update: 01:02:05)", form.Text)
+            form.TimeToRefresh = 45
+            form.TimeToRefresh2 = 0
+            Run(form, "Timer1_Tick")
+            Assert.Equal("TalviTo (Update: NOW)", form.Text)
+            Assert.EndsWith("] Spieler: 3 von 12", Label1(form))
+            Assert.Equal(45, form.TimeToRefresh2)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub JoinServerSaysThatGtIsNotRegistered()
         Using form As New Form1
             Assert.Equal("gt://: Server konnte nicht gejoint werden, da dass Protokoll 'gt://' im System nicht registriert ist!",
