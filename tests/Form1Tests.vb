@@ -106,6 +106,21 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub AJoinPlaysSoundWavOrSaysThatItIsMissing()
+        Using form As New Form1
+            Assert.Null(Dialog(form, "WebDataAuswerten"))
+            Assert.Equal(3, form.SpielersVorher)
+            Environment.CurrentDirectory = Site.Folder
+            Site.Players("5 12")
+            Assert.Equal("Neuer Spieler: Neuer Spieler gejoint, aber 'sound.wav' fehlt!", Dialog(form, "WebDataAuswerten"))
+            Assert.Null(Dialog(form, "WebDataAuswerten"))
+            Site.Players("2 12")
+            Assert.Null(Dialog(form, "WebDataAuswerten"))
+            Assert.Equal(2, form.SpielersVorher)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub JoinServerSaysThatGtIsNotRegistered()
         Using form As New Form1
             Assert.Equal("gt://: Server konnte nicht gejoint werden, da dass Protokoll 'gt://' im System nicht registriert ist!",
