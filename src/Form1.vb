@@ -91,8 +91,8 @@ Public Class Form1
             regLocKey = regLocKey.CreateSubKey("TalviTo")
             ' Both values are saved as strings. Form1_Load converts them back when assigning Top
             ' and Left.
-            regLocKey.SetValue("QUAVIVIOTop", Me.Top, Microsoft.Win32.RegistryValueKind.String)
-            regLocKey.SetValue("QUAVIVIOLeft", Me.Left, Microsoft.Win32.RegistryValueKind.String)
+            regLocKey.SetValue("QUAVIVIOTop", CStr(Me.Top), Microsoft.Win32.RegistryValueKind.String)
+            regLocKey.SetValue("QUAVIVIOLeft", CStr(Me.Left), Microsoft.Win32.RegistryValueKind.String)
             regLocKey.Close()
         Catch
         End Try

@@ -121,6 +121,25 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ThePositionIsSavedOnCloseAndTakenOnLoad()
+        Using form As New Form1
+            form.Show()
+            form.Top = 123
+            form.Left = 45
+            form.Close()
+        End Using
+        Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\TalviTo")
+            Assert.Equal("123", key.GetValue("QUAVIVIOTop"))
+            Assert.Equal("45", key.GetValue("QUAVIVIOLeft"))
+        End Using
+        Using form As New Form1
+            form.Show()
+            Assert.Equal(123, form.Top)
+            Assert.Equal(45, form.Left)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub JoinServerSaysThatGtIsNotRegistered()
         Using form As New Form1
             Assert.Equal("gt://: Server konnte nicht gejoint werden, da dass Protokoll 'gt://' im System nicht registriert ist!",
