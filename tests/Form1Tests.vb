@@ -14,7 +14,6 @@ Public Class Site
 
     Public Sub New()
         IO.Directory.CreateDirectory(Folder)
-        Players("3 12")
         Server = Process.Start(New ProcessStartInfo("mono", """" + IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GameTracker.exe") + """ 8127") With
                                {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Folder})
         Server.StandardOutput.ReadLine()
