@@ -87,8 +87,7 @@ Public Class Form1
     Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Try
             Dim regLocKey As Microsoft.Win32.RegistryKey
-            regLocKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-            regLocKey = regLocKey.CreateSubKey("TalviTo")
+            regLocKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\TalviTo")
             ' Both values are saved as strings. Form1_Load converts them back when assigning Top
             ' and Left.
             regLocKey.SetValue("QUAVIVIOTop", CStr(Me.Top), Microsoft.Win32.RegistryValueKind.String)
