@@ -25,25 +25,30 @@ Public Class Form1
             Case "-1"
                 Label1.Text = GimmeTime() + "ERR: Server antwortet nicht!"
             Case Else
-                ' The count is the text between the span marker and the next closing span tag. The
-                ' maximum is cut out the same way.
-                Dim spiecache() As String = Strings.Split(DasZeug, "<span id=""HTML_num_players"">", , CompareMethod.Text)
-                spiecache = Strings.Split(spiecache(1), "</span>", , CompareMethod.Text)
-                Dim maxcache() As String = Strings.Split(DasZeug, "<span id=""HTML_max_players"">", , CompareMethod.Text)
-                maxcache = Strings.Split(maxcache(1), "</span>", , CompareMethod.Text)
-                Label1.Text = GimmeTime() + "Spieler: " + spiecache(0) + " von " + maxcache(0)
+                Try
+                    ' The count is the text between the span marker and the next closing span tag. The
+                    ' maximum is cut out the same way. A page without them (an error or maintenance page) is
+                    ' shown like the -2 code, and the previous count is kept.
+                    Dim spiecache() As String = Strings.Split(DasZeug, "<span id=""HTML_num_players"">", , CompareMethod.Text)
+                    spiecache = Strings.Split(spiecache(1), "</span>", , CompareMethod.Text)
+                    Dim maxcache() As String = Strings.Split(DasZeug, "<span id=""HTML_max_players"">", , CompareMethod.Text)
+                    maxcache = Strings.Split(maxcache(1), "</span>", , CompareMethod.Text)
+                    Label1.Text = GimmeTime() + "Spieler: " + spiecache(0) + " von " + maxcache(0)
 
-                'Neuer geht rein?
-                If spiecache(0) > SpielersVorher Then
-                    Try
-                        ' Background mode lets the update return without waiting for the sound to
-                        ' finish. A missing file falls through to the message box instead.
-                        My.Computer.Audio.Play("sound.wav", AudioPlayMode.Background)
-                    Catch ex As Exception
-                        MessageBox.Show("Neuer Spieler gejoint, aber 'sound.wav' fehlt!", "Neuer Spieler", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    End Try
-                End If
-                SpielersVorher = spiecache(0)
+                    'Neuer geht rein?
+                    If spiecache(0) > SpielersVorher Then
+                        Try
+                            ' Background mode lets the update return without waiting for the sound to
+                            ' finish. A missing file falls through to the message box instead.
+                            My.Computer.Audio.Play("sound.wav", AudioPlayMode.Background)
+                        Catch ex As Exception
+                            MessageBox.Show("Neuer Spieler gejoint, aber 'sound.wav' fehlt!", "Neuer Spieler", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        End Try
+                    End If
+                    SpielersVorher = spiecache(0)
+                Catch
+                    Label1.Text = GimmeTime() + "ERR: Auswerten der Daten gescheitert!"
+                End Try
         End Select
     End Sub
 

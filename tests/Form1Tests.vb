@@ -81,9 +81,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ASiteThatDoesNotAnswerIsShownAsAnError()
-        Environment.SetEnvironmentVariable("TALVITO_URL", "http://127.0.0.1:1")
+    Public Sub ASiteThatDoesNotAnswerOrShowsNoCountIsShownAsAnError()
+        Site.Players("Wartung")
         Using form As New Form1
+            Run(form, "LinkLabel1_LinkClicked")
+            Assert.EndsWith("] ERR: Auswerten der Daten gescheitert!", Label1(form))
+            Environment.SetEnvironmentVariable("TALVITO_URL", "http://127.0.0.1:1")
             Run(form, "LinkLabel1_LinkClicked")
             Assert.EndsWith("] ERR: Server antwortet nicht!", Label1(form))
         End Using

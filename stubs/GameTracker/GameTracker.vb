@@ -1,7 +1,8 @@
 ' Stand-in for the server-list web site that TalviTo reads its player count from. It serves
 ' GET /server_info/<address>/ on 127.0.0.1 (port from the first argument, 8027 when none) as a
 ' plain page with the two spans TalviTo looks for; N and M come from players.txt ("N M") in the
-' working directory, read at every request. Any other path gets 404.
+' working directory, read at every request. A players.txt that starts with a word (e.g. "Wartung")
+' gets a page of that word without the spans, as a maintenance page. Any other path gets 404.
 Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -18,7 +19,11 @@ Module GameTracker
             Dim page As String = ""
             If context.Request.HttpMethod = "GET" AndAlso Regex.IsMatch(context.Request.Url.AbsolutePath, "^/server_info/[^/]+/$") Then
                 Dim players() As String = File.ReadAllText("players.txt").Split()
-                page = "<html><body>Spieler: <span id=""HTML_num_players"">" + players(0) + "</span> / <span id=""HTML_max_players"">" + players(1) + "</span></body></html>"
+                If Not IsNumeric(players(0)) Then
+                    page = "<html><body>" + players(0) + "</body></html>"
+                Else
+                    page = "<html><body>Spieler: <span id=""HTML_num_players"">" + players(0) + "</span> / <span id=""HTML_max_players"">" + players(1) + "</span></body></html>"
+                End If
             Else
                 context.Response.StatusCode = 404
             End If
