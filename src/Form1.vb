@@ -1,7 +1,4 @@
 Option Explicit On
-Imports System.IO.Ports
-Imports System.Convert
-Imports System.String
 Public Class Form1
 
     Public TimeToRefresh As Integer = 30
@@ -61,7 +58,7 @@ Public Class Form1
     Private Function SecToTime(ByVal Seconds As Long) As String
         Dim span As New TimeSpan
         span = TimeSpan.FromSeconds(Seconds)
-        Return ([String].Concat(Strings.Format(span.Hours, "00"), ":", Strings.Format(span.Minutes, "00"), ":", Strings.Format(span.Seconds, "00")))
+        Return ([String].Concat(Format(span.Hours, "00"), ":", Format(span.Minutes, "00"), ":", Format(span.Seconds, "00")))
     End Function
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
