@@ -56,8 +56,7 @@ Public Class Form1
     ''' Days are dropped from the result. For example, 3725 seconds gives "01:02:05".
     ''' </summary>
     Private Function SecToTime(ByVal Seconds As Long) As String
-        Dim span As New TimeSpan
-        span = TimeSpan.FromSeconds(Seconds)
+        Dim span As TimeSpan = TimeSpan.FromSeconds(Seconds)
         Return ([String].Concat(Format(span.Hours, "00"), ":", Format(span.Minutes, "00"), ":", Format(span.Seconds, "00")))
     End Function
 
