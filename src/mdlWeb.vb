@@ -6,7 +6,6 @@ Module mdlWeb
     ''' </summary>
     Public Function GetWebData() As String
         Dim bytx As Byte()
-        Dim strx As String
         Try
             If My.Computer.Network.IsAvailable Then
                 Dim bolx As New WebClient
@@ -20,8 +19,7 @@ Module mdlWeb
                     Return "-1"
                 End Try
                 Try
-                    strx = System.Text.Encoding.UTF8.GetString(bytx)
-                    Return strx
+                    Return System.Text.Encoding.UTF8.GetString(bytx)
                 Catch
                     Return "-2"
                 End Try
