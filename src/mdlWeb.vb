@@ -8,13 +8,13 @@ Module mdlWeb
         Dim bytx As Byte()
         Try
             If My.Computer.Network.IsAvailable Then
-                Dim bolx As New WebClient
-                bolx.Proxy = Nothing
+                Dim webx As New WebClient
+                webx.Proxy = Nothing
                 ' TALVITO_URL can point the fetch at another site root (scheme, host and port).
                 Dim strRoot As String = Environ("TALVITO_URL")
                 If strRoot = "" Then strRoot = "http://www.gametracker.com"
                 Try
-                    bytx = bolx.DownloadData(strRoot + "/server_info/203.0.113.153:27960/")
+                    bytx = webx.DownloadData(strRoot + "/server_info/203.0.113.153:27960/")
                 Catch
                     Return "-1"
                 End Try
