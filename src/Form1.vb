@@ -2,7 +2,7 @@ Option Explicit On
 Public Class Form1
 
     Public TimeToRefresh As Integer = 30
-    Public TimeToRefresh2 As Integer = 30
+    Public TimeToRefresh2 As Integer = TimeToRefresh
     Public SpielersVorher As Integer
 
     ''' <summary>
